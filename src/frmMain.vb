@@ -84,7 +84,19 @@ Public Class frmMain
             ' this handler. If DoEvents throws, the timer is not re-enabled.
             tmrMeeting.Enabled = False
 
-           
+            If Not m_blnInMeeting Then
+                For Each A As Object In I
+                    If A.Start <= dtNow AndAlso A.End > dtNow Then
+                        VibrateSettings()
+                        m_blnInMeeting = True
+                        m_dteEnds = A.End
+                        Exit For
+                    End If
+                Next
+            ElseIf dtNow >= m_dteEnds Then
+                InitSettings()
+                m_blnInMeeting = False
+            End If
             System.Windows.Forms.Application.DoEvents()
             tmrMeeting.Enabled = True
         Catch ex As Exception
