@@ -437,8 +437,8 @@ Public Class frmMain
                 End Try
 
                 Try
-                    ' System\State Profile receives the saved ActiveProfile string, not the saved
-                    ' System\State Profile value.
+                    ' System\State Profile first receives the saved ActiveProfile string, then the
+                    ' saved System\State Profile value where there is one.
                     m_System.SetValue("Profile", m_strDefaultProfile)
                     AudioUpdateFromRegistry()
                 Catch ex As Exception
@@ -446,7 +446,7 @@ Public Class frmMain
 
 
                 Try
-                    m_System.SetValue("Profile", m_strDefaultProfile)
+                    m_System.SetValue("Profile", m_strDefaultSystemProfile)
                     AudioUpdateFromRegistry()
 
                 Catch ex As Exception
