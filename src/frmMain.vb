@@ -59,6 +59,7 @@ Public Class frmMain
     Dim m_strDefaultRingTone0Sound As String
 
     Dim m_intDefaultNotificationsShellOverridesMode As Integer
+    Dim m_intDefaultBatteryTimeout As Integer
 
     ''' <summary>
     ''' Called after each registry write so the audio system reloads its settings from the registry.
@@ -254,6 +255,10 @@ Public Class frmMain
             End Try
             Try
                 m_intDefaultNotificationsShellOverridesMode = m_Notify.GetValue("Mode")
+            Catch ex As Exception
+            End Try
+            Try
+                m_intDefaultBatteryTimeout = m_Battery.GetValue("BatteryTimeout", 3)
             Catch ex As Exception
             End Try
             
@@ -502,7 +507,7 @@ Public Class frmMain
             End Try
 
             Try
-                m_Battery.SetValue("BatteryTimeout", 3, RegistryValueKind.DWord)
+                m_Battery.SetValue("BatteryTimeout", m_intDefaultBatteryTimeout, RegistryValueKind.DWord)
                 AudioUpdateFromRegistry()
             Catch
             End Try
