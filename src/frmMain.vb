@@ -293,7 +293,7 @@ Public Class frmMain
     ''' <summary>
     ''' Closing the form restores the saved settings. An exception here does not cancel the close.
     ''' </summary>
-    Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+    Private Sub frmMain_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         Try
             InitSettings()
         Catch ex As Exception
