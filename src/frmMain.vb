@@ -36,13 +36,13 @@ Public Class frmMain
     ''' The m_*Default* fields and the three ring tone scripts are read once in New and are only
     ''' ever read again by InitSettings.
     ''' </summary>
-    Dim m_intDefaultSoundSytem As Integer
+    Dim m_intDefaultSoundSystem As Integer
     Dim m_strDefaultProfile As String
     Dim m_strDefaultSystemProfile As String
     Dim m_intDefaultRing As Integer
     Dim m_ring As RegistryKey
     Dim m_intDefaultStatus As Integer
-    Dim m_intDefaultExtSTatus As Integer
+    Dim m_intDefaultExtStatus As Integer
 
     Dim m_Notify As RegistryKey
     Dim m_Battery As RegistryKey
@@ -158,7 +158,7 @@ Public Class frmMain
 
         End Try
         Try
-            m_intDefaultExtSTatus = m_Phone.GetValue("Extended Status")
+            m_intDefaultExtStatus = m_Phone.GetValue("Extended Status")
         Catch ex As Exception
         End Try
         ' Each branch opens its own set of keys. A key that is not opened stays Nothing, and any
@@ -180,7 +180,7 @@ Public Class frmMain
             End Try
 
             Try
-                m_intDefaultSoundSytem = m_SoundSystem.GetValue("InitVol")
+                m_intDefaultSoundSystem = m_SoundSystem.GetValue("InitVol")
             Catch ex As Exception
             End Try
 
@@ -413,7 +413,7 @@ Public Class frmMain
                 End Try
 
                 Try
-                    m_SoundSystem.SetValue("InitVol", m_intDefaultSoundSytem)
+                    m_SoundSystem.SetValue("InitVol", m_intDefaultSoundSystem)
                     AudioUpdateFromRegistry()
                 Catch ex As Exception
                 End Try
@@ -463,7 +463,7 @@ Public Class frmMain
                 Catch ex As Exception
                 End Try
                 Try
-                    m_Phone.SetValue("Extended Status", m_intDefaultExtSTatus)
+                    m_Phone.SetValue("Extended Status", m_intDefaultExtStatus)
                     AudioUpdateFromRegistry()
                 Catch
                 End Try
