@@ -75,8 +75,8 @@ Public Class frmMain
     ''' Runs every 10000 ms once a timer enables it.
     ''' </summary>
     Private Sub tmrMeeting_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrMeeting.Tick
-        Dim I As Object
-        I = m_objAppSession.Appointments.Items()
+        Dim objAppointments As Object
+        objAppointments = m_objAppSession.Appointments.Items()
         Dim dtNow As Date = Date.Now()
 
         Try
@@ -86,7 +86,7 @@ Public Class frmMain
             tmrMeeting.Enabled = False
 
             If Not m_blnInMeeting Then
-                For Each A As Object In I
+                For Each A As Object In objAppointments
                     If A.Start <= dtNow AndAlso A.End > dtNow Then
                         VibrateSettings()
                         m_blnInMeeting = True
